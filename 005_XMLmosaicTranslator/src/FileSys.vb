@@ -1,0 +1,5 @@
+Module FileSys
+    Public Sub ProcessFS(ByVal MetCall As String)
+
+    End Sub
+End Module
