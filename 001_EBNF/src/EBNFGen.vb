@@ -139,7 +139,7 @@ Module EBNFGen
                 End If
             ElseIf sub_.Contains("[") Then
                 index = j.ToString
-                If sub_ Like "*[*]" Then
+                If sub_ Like "*[[]*]" Then
                     index = j
                 Else
                     j = j + 1
@@ -216,9 +216,8 @@ Module EBNFGen
 
 
     ''' <summary>
-    ''' Same indexing and classification as ProcessCode, stored in xml2. There is no '[' branch
-    ''' and the one-word call test is narrower, so such words can be indexed differently than in
-    ''' ProcessCode.
+    ''' Same indexing and classification as ProcessCode, stored in xml2. There is no '[' branch,
+    ''' so a bracketed word can be indexed differently than in ProcessCode.
     ''' </summary>
     Sub ProcessIntCode(ByVal stmt As String)
         intcode = stmt
@@ -248,11 +247,11 @@ Module EBNFGen
                 End If
             ElseIf sub_.Contains("(") And sub_ <> "(=" And sub_ <> "!(" And sub_ <> "!(=" And sub_ <> "(" Then
                 index2 = j.ToString
-                If sub_ Like "*(*)" Then
+                If sub_ Like "*(*)" Or sub_ Like "*(*)*" Then
                     index2 = j
                 Else
                     j = j + 1
-                    Do While (s(j) Like "*)" = False)
+                    Do While (s(j) Like "*)" Or s(j) Like "*)*") = False
                         j = j + 1
                     Loop
                     index2 = index2 & "|" & j.ToString

@@ -1,4 +1,4 @@
-Module arit
+Class Arithmetic
     Function Add(ByVal Num1 As Double, ByVal Num2 As Double) As Double
         Dim Ans As Double
         Ans = (Num1 + Num2)
@@ -24,4 +24,4 @@ Module arit
         Divide = Ans
     End Function
 
-End Module
+End Class

@@ -1,4 +1,5 @@
 Module main
+    Dim Arit As New Arithmetic
 
     Sub Main()
         Console.WriteLine("Hello Maths")
@@ -37,8 +38,8 @@ Module main
         x = Console.ReadLine()
         Console.WriteLine("Enter Num2")
         y = Console.ReadLine()
-        ' Qualified with the module name because this module's own Add sub would otherwise hide
-        ' arit.Add.
+        ' Called through the Arit field because this module's own Add sub would otherwise hide
+        ' Arithmetic.Add.
         num = Arit.Add(x, y)
         Console.WriteLine("The answer is " & num)
     End Sub

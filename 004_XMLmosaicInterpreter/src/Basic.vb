@@ -230,7 +230,7 @@ Module Basic
         Dim xcount = <root><%= From el In myXML.Elements("Counter").Elements("Count") Select el %></root>
         Dim count As Integer = CInt(xcount)
         Dim ass = assignment
-        Dim newAss As String() = ass.Split("="c)
+        Dim newAss As String() = ass.Split(New Char() {"="c}, 2)
         newAss(0) = newAss(0).Trim(" "c)
         newAss(1) = newAss(1).Trim(" "c)
         Dim newcount = ""

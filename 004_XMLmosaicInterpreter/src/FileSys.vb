@@ -6,7 +6,7 @@ Module FileSys
     ''' </summary>
     Sub ProcessFS(ByVal MetCall As String)
         Dim Limiter As String = MetCall
-        Dim Limiter1() As String = Limiter.Split("(", ")")
+        Dim Limiter1() As String = Limiter.Split("("c, ")"c)
         Select Case Limiter1(0)
             Case Is = "WriteAllText"
                 WriteAll(Limiter1(1))

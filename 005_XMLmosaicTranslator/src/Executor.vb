@@ -4,6 +4,7 @@ Module Executor
     ''' assignments. An assignment with brackets therefore goes to StmtProcess.
     ''' </summary>
     Public Sub Process(ByVal Instruction As String)
+        Instruction = Instruction.Trim
         If Instruction Like "//*" Then Exit Sub
         If Instruction = "" Or Instruction = " " Then Exit Sub
         If Instruction.Contains("[") And Instruction.Contains("]") Then
@@ -25,9 +26,11 @@ Module Executor
             ElseIf Instruction.Contains("Console.Clear()") Then
                 AddtoDest("Console.Clear()" & vbCr)
             Else
-                Dim sp3() As String = Instruction.Split(".")
+                Dim sp3() As String = Instruction.Split(New Char() {"."c}, 2)
                 If sp3(0) = "Console" Then
                     ConsoleP(sp3(1))
+                ElseIf sp3(0) = "FileSystem" Then
+                    ProcessFS(sp3(1))
                 Else
                     Input(Instruction)
                 End If
