@@ -31,7 +31,7 @@ Module CompileVBtoNET
             My.Computer.FileSystem.WriteAllBytes(AssemblyPath, Image.ToArray, False)
             System.Console.WriteLine("The assembly was written to " & AssemblyPath)
         Else
-            ' Each error reads "file(line,column): error BCnnnnn: message".
+            ' Each error reads "file(line) : error BCnnnnn: message".
             For Each Diag In Result.Diagnostics
                 If Diag.Severity = DiagnosticSeverity.Error Then System.Console.WriteLine(Diag.ToString)
             Next
