@@ -1,6 +1,6 @@
 Public Class EBNFTests
     Shared Function RunEBNF(Code As String, Index As String, Folder As String) As String
-        Return Run(ExePath("001_EBNF", "EBNF.exe"), Code & vbLf & Index & vbLf, Folder)
+        Return Run(ExePath("001_EBNF", "EBNF.exe"), Code & vbLf & Index & vbLf, Folder, IOMap:=True)
     End Function
 
     <Fact>
@@ -11,8 +11,8 @@ Public Class EBNFTests
         Assert.Contains("<rep sid=""2"">0 1 2 3|4 5 6</rep>", Output)
         Assert.Contains("<rep sid=""3"">if ident == str ident func(ident,str)</rep>", Output)
         Assert.Equal(" 'a b'", LineAfter(Lines(Output), "Enter an index"))
-        ' Without MONO_IOMAP the fixed path D:\Code\xml.xml is a file of that name in the working folder.
-        Assert.Contains("<rep sid=""3"">", File.ReadAllText(Path.Combine(Folder, "D:\Code\xml.xml")))
+        ' Documents\Code\xml.xml is $HOME/Code/xml.xml under MONO_IOMAP=all.
+        Assert.Contains("<rep sid=""3"">", File.ReadAllText(Path.Combine(Folder, "Code", "xml.xml")))
     End Sub
 
     <Fact>
@@ -29,6 +29,14 @@ Public Class EBNFTests
         Assert.Contains("<rep sid=""2"">0 1 2 3 4 5 6|10</rep>", Output)
         Assert.Contains("<rep sid=""3"">ident ident ident == num  [i = ident + num</rep>", Output)
         Assert.Equal(" [i = i + 1:Console.WriteLine(i)]", LineAfter(Lines(Output), "Enter an index"))
+    End Sub
+
+    <Fact>
+    Public Sub NestedCallsTheirArithmeticArgumentsAndATrailingCommentAreClassified()
+        Dim Output = RunEBNF("x = f(g(a + b),h(c - d,e)) // sum it", "2|6", NewFolder())
+        Assert.Contains("<rep sid=""2"">0 1 2|6 7 8 9</rep>", Output)
+        Assert.Contains("<rep sid=""3"">ident = func(func(ident + ident),func(ident - ident,ident)) comment</rep>", Output)
+        Assert.Equal(" f(g(a + b),h(c - d,e))", LineAfter(Lines(Output), "Enter an index"))
     End Sub
 
     <Fact>

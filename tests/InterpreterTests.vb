@@ -22,8 +22,9 @@ Public Class InterpreterTests
     msg = 'Hi ' + name + ', n is ' + n;
     Console.WriteLine(msg);
     Console.WriteLine(r);
-    Console.WriteLine(n - 10 / 4);", "Ada" & vbLf)
-        Assert.Equal({"Hi Ada, n is 14", "7.14159265358979", "11.5"}, Printed)
+    Console.WriteLine(n - 10 / 4);
+    Console.WriteLine(2.5);", "Ada" & vbLf)
+        Assert.Equal({"Hi Ada, n is 14", "7.14159265358979", "11.5", "2.5"}, Printed)
     End Sub
 
     <Theory>
@@ -42,6 +43,20 @@ Public Class InterpreterTests
     End Sub
 
     <Fact>
+    Public Sub LoopsCompareStringValues()
+        Dim Printed = RunMain(NewFolder(), "
+    string s;
+    string t;
+    s = 'a';
+    t = 'a b';
+    do until s == 'aaa' [s = s + 'a'];
+    Console.WriteLine(s);
+    do while s != t [s = t];
+    Console.WriteLine(s);")
+        Assert.Equal({"aaa", "a b"}, Printed)
+    End Sub
+
+    <Fact>
     Public Sub ComparisonOperators()
         Dim Printed = RunMain(NewFolder(), "
     if 2 ( 3 [Console.WriteLine('lt')];
@@ -49,9 +64,12 @@ Public Class InterpreterTests
     if 3 ) 3 [Console.WriteLine('gt')];
     if 2 != 3 [Console.WriteLine('ne')];
     if 4 !)= 5 [Console.WriteLine('not ge')];
+    if 3 !( 3 [Console.WriteLine('not lt')];
+    if 3 !) 3 [Console.WriteLine('not gt')];
+    if 2 !( 3 [Console.WriteLine('2 not lt 3')];
     if 'abc' like 'a*' [Console.WriteLine('like')];
     if 'abc' !like 'a*' [Console.WriteLine('not like')];")
-        Assert.Equal({"lt", "le", "ne", "not ge", "like"}, Printed)
+        Assert.Equal({"lt", "le", "ne", "not ge", "not lt", "not gt", "like"}, Printed)
     End Sub
 
     <Fact>
@@ -63,6 +81,15 @@ Public Class InterpreterTests
     return c;
     }", "void Show(string t){
     Console.WriteLine('Show ' + t);
+    }", "string Describe(double v){
+    string w;
+    double x;
+    x = Calc.Add(v, v);
+    Calc.Show('x');
+    w = 'twice is ' + x;
+    return w;
+    }", "double Sum(double p; double q){
+    return p + q;
     }")
         WriteSolution(Folder, "Program", "Calc")
         Dim Printed = RunMain(Folder, "
@@ -72,8 +99,12 @@ Public Class InterpreterTests
     Console.WriteLine(d);
     s = 'Sum ' + Calc.Add(1, 2);
     Console.WriteLine(s);
-    Calc.Show('done');")
-        Assert.Equal({"5.5", "Sum 3", "Show done"}, Printed)
+    Calc.Show('done');
+    s = Calc.Describe(4);
+    Console.WriteLine(s);
+    d = Calc.Sum(2, 3);
+    Console.WriteLine(d);")
+        Assert.Equal({"5.5", "Sum 3", "Show done", "Show x", "twice is 8", "5"}, Printed)
     End Sub
 
     <Fact>

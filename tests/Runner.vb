@@ -20,9 +20,10 @@ Module Runner
 
     ''' <summary>
     ''' Returns standard output followed by standard error. Without Display the program has no X
-    ''' display, so a message box throws at once instead of waiting for a click.
+    ''' display, so a message box throws at once instead of waiting for a click. With PressEnter,
+    ''' xdotool presses Enter on every window every 3 seconds, which closes a message box.
     ''' </summary>
-    Function Run(Exe As String, Input As String, Folder As String, Optional IOMap As Boolean = False, Optional Display As Boolean = False) As String
+    Function Run(Exe As String, Input As String, Folder As String, Optional IOMap As Boolean = False, Optional Display As Boolean = False, Optional PressEnter As Boolean = False) As String
         Dim Info As New ProcessStartInfo("mono", """" & Exe & """") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
             .RedirectStandardError = True, .WorkingDirectory = Folder}
@@ -35,6 +36,10 @@ Module Runner
             P.StandardInput.Close()
             Dim Out = P.StandardOutput.ReadToEndAsync()
             Dim Err = P.StandardError.ReadToEndAsync()
+            For Press = 1 To If(PressEnter, 20, 0)
+                If P.WaitForExit(3000) Then Exit For
+                Process.Start("xdotool", "search --name . key --window %@ Return").WaitForExit()
+            Next
             If Not P.WaitForExit(180000) Then P.Kill()
             Return Out.Result & Err.Result
         End Using

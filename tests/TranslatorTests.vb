@@ -45,8 +45,11 @@ Public Class TranslatorTests
     Console.WriteLine(2.5);
     Console.WriteLine('Done.');
     if n ) 1 [Console.WriteLine(n)]elseif n == 1 [Console.WriteLine('one')]else[Console.WriteLine('none')];
+    if n !( 1 [Console.WriteLine(n)]elseif n !) 2 [Console.WriteLine(n)];
     do until n == 3 [n = n + 1];
     do while n ) 0 [n = n - 1];
+    do until n !( 3 [n = n + 1];
+    do while n !) 0 [n = n - 1];
     FileSystem.CreateDirectory('out');
     FileSystem.WriteAllText('out\a.txt', s, False);
     s = FileSystem.ReadAllText('out\a.txt');
@@ -62,9 +65,11 @@ Public Class TranslatorTests
     return y;
     }", "void Show(string t){
     Console.WriteLine(t);
+    }", "double Sum(double p; double q){
+    return p + q;
     }")
         WriteSolution(Folder, "Program", "Calc")
-        Translate("1|Solution.xml|2", Folder)
+        Translate("1|./Solution.xml|2", Folder)
         Dim VB = File.ReadAllText(Path.Combine(Folder, "Solution.vb")).Split(CChar(vbCr))
         For Each Expected In {"Sub Main()", "Dim name As String", "Dim r As Double", "Dim n As Integer", "Dim b As Boolean",
                               "name = Console.ReadLine()", "s = ""a=b""", "s = ""Hi "" & name",
@@ -72,12 +77,21 @@ Public Class TranslatorTests
                               "Console.WriteLine(2.5)", "Console.WriteLine(""Done."")",
                               "If n > 1 Then", "Console.WriteLine(n)", "ElseIf n = 1 Then", "Else", "End If",
                               "Do Until n = 3", "n = n + 1", "Loop", "Do While n > 0", "n = n - 1",
+                              "If n >= 1 Then", "ElseIf n <= 2 Then", "Do Until n >= 3", "Do While n <= 0", "Return p + q",
                               "FileIO.FileSystem.CreateDirectory(""out"")", "FileIO.FileSystem.WriteAllText(""out\a.txt"", s, False)",
                               "s = FileIO.FileSystem.ReadAllText(""out\a.txt"")", "Calc.Show(s)",
                               "Function Add(ByVal a As Double, ByVal c As Double) As Double", "Return e", "y = Add(x, x)",
                               "Sub Show(ByVal t As String)"}
             Assert.Contains(Expected, VB)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub AProjectThatCannotBeLoadedIsNotReportedAsTranslated()
+        Dim Output = Run(Translator, "1" & vbLf & "Missing.xml" & vbLf & "2" & vbLf, NewFolder(), IOMap:=True, Display:=True, PressEnter:=True)
+        Assert.Contains("Now Translating XMLmosaic code to VB code", Output)
+        Assert.DoesNotContain("Translation to VB code is Ready", Output)
+        Assert.DoesNotContain("Unhandled Exception", Output)
     End Sub
 
     <Fact>

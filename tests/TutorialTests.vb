@@ -4,7 +4,7 @@ Public Class TutorialTests
         Dim Output = Run(ExePath("003_part", "App.exe"), "hello there\nSam\n30\nAda\nLovelace\n4\n2\n".Replace("\n", vbLf), NewFolder())
         Dim Printed = Lines(Output)
         For Each Expected In {"hello there was entered on this very console", "Your name is Sam and you are 30 years old",
-                              "Your full name is Ada Lovelace", "The answer for x is 12", "this was the last resort",
+                              "Your full name is Ada Lovelace", "The answer for x is 12", "x is 12",
                               "x is less than 10", "condition has been met", "word begins with h"}
             Assert.Contains(Expected, Printed)
         Next

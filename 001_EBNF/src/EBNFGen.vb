@@ -17,7 +17,7 @@ Module EBNFGen
     Public xml As XElement = <stmt id="1"></stmt>
 
     ''' <summary>
-    ''' This is never cleared, so each ProcessIntCode call adds another set of sid 1 to 3.
+    ''' Each ProcessIntCode call adds a set of sid 1 to 3, and ret clears it once it has read sid 3.
     ''' </summary>
     Public xml2 As XElement = <stmt id="1"></stmt>
 
@@ -131,10 +131,13 @@ Module EBNFGen
                 If sub_ Like "*(*)" Or sub_ Like "*(*)*" Then
                     index = j
                 Else
-                    j = j + 1
-                    Do While (s(j) Like "*)" Or s(j) Like "*)*") = False
+                    ' The span ends where every '(' opened from sub_ on is closed, so a nested
+                    ' call's ')' does not end it.
+                    Dim open As Integer = sub_.Split("(").Length - sub_.Split(")").Length
+                    Do
                         j = j + 1
-                    Loop
+                        open = open + s(j).Split("(").Length - s(j).Split(")").Length
+                    Loop While open > 0
                     index = index & "|" & j.ToString
                 End If
             ElseIf sub_.Contains("[") Then
@@ -195,9 +198,8 @@ Module EBNFGen
             End If
             idx = ret(idx)
             ident = ident & idx & " "
-            ' ident starts with the first token's category, so this stops only when that first
-            ' token is a comment.
-            If ident Like "comment*" Then Exit Do
+            ' A comment runs to the end of the line, so its words are not classified.
+            If idx Like "comment*" Then Exit Do
         Loop
 
         ident = ident.Trim()
@@ -206,8 +208,9 @@ Module EBNFGen
         xml.Add(xml_)
         Console.WriteLine(xml)
 
-        ' Overwrites the file on every run, because append is False.
-        My.Computer.FileSystem.WriteAllText("D:\Code\xml.xml", xml.ToString, False)
+        ' Overwrites the file in Documents\Code on every run, because append is False.
+        My.Computer.FileSystem.CreateDirectory(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Code")
+        My.Computer.FileSystem.WriteAllText(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Code\xml.xml", xml.ToString, False)
 
         'The code is now ready to be stored.  It must be stored in such a way so that retrieving the original code will be easy.
 
@@ -250,10 +253,13 @@ Module EBNFGen
                 If sub_ Like "*(*)" Or sub_ Like "*(*)*" Then
                     index2 = j
                 Else
-                    j = j + 1
-                    Do While (s(j) Like "*)" Or s(j) Like "*)*") = False
+                    ' The span ends where every '(' opened from sub_ on is closed, so a nested
+                    ' call's ')' does not end it.
+                    Dim open As Integer = sub_.Split("(").Length - sub_.Split(")").Length
+                    Do
                         j = j + 1
-                    Loop
+                        open = open + s(j).Split("(").Length - s(j).Split(")").Length
+                    Loop While open > 0
                     index2 = index2 & "|" & j.ToString
                 End If
             Else
@@ -293,7 +299,7 @@ Module EBNFGen
             End If
             idx = ret(idx)
             ident = ident & idx & " "
-            If ident Like "comment*" Then Exit Do
+            If idx Like "comment*" Then Exit Do
         Loop
 
         ident = ident.Trim()
@@ -331,9 +337,11 @@ Module EBNFGen
             Dim stopIndex As Integer = s.Length - 1
             Dim s2 As String = ""
             s2 = s.Substring(startIndex)
-            ' Trim removes ')' from both ends of the argument text.
-            s2 = s2.Trim(")")
+            ' Only the call's own closing ')' is removed, so a last argument that is a call keeps
+            ' its own.
+            s2 = s2.Substring(0, s2.Length - 1)
             Dim isInString As Boolean = False
+            Dim depth As Integer = 0
             Dim c As Integer = -1
             Dim j As String = ""
             Dim i As Integer = s2.Length - 1
@@ -348,9 +356,12 @@ Module EBNFGen
                         isInString = False
                     End If
                 End If
-                If k <> "," Then j = j & k
+                ' Commas inside a nested call's parentheses belong to that call's argument.
+                If isInString = False And k = "(" Then depth = depth + 1
+                If isInString = False And k = ")" Then depth = depth - 1
+                If k <> "," Or depth > 0 Then j = j & k
                 If k = "," Then
-                    If isInString = False Then
+                    If isInString = False And depth = 0 Then
                         j = ret(j)
                         f = f & j & ","
                         j = ""
@@ -370,8 +381,7 @@ Module EBNFGen
         ElseIf s.Contains(" + ") Or s.Contains(" - ") Or s.Contains(" * ") Or s.Contains(" / ") Then
             ProcessIntCode(s)
 
-            ' xml2 keeps the layers of every earlier call, so this value joins all sid 3 texts
-            ' produced so far in the run.
+            ' xml2 holds only this expression's layers, because it is cleared after each read.
             Dim root As XElement = _
                 <Root>
                         <%= From el In xml2.<rep> _
@@ -379,6 +389,7 @@ Module EBNFGen
                             Select el %>
                     </Root>
             s = root
+            xml2.RemoveNodes()
         ElseIf s = "if" Or s = "elseif" Or s = "else" Then
             s = s
         ElseIf s Like "[a-z]*" Or s Like "[A-Z]*" Then

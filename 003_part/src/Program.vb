@@ -197,7 +197,7 @@ Module stmts
         ElseIf extra = 5 Then
             Console.WriteLine("x is 5")
             Console.WriteLine("x is not 10")
-        ElseIf extra <> 12 Then
+        ElseIf extra = 12 Then
             Console.WriteLine("x is 12")
         Else
             Console.WriteLine("this was the last resort")

@@ -382,13 +382,15 @@ Module Basic
                 str = str.Trim
                 ' A piece that looks like a call is run through Relations.Input with MakeVar set.
                 ' Its result is then read as the value of the variable named by
-                ' Relations.CurrentMethod.
+                ' Relations.CurrentMethod, which then gets back the running method's name.
                 If str Like "*.*(*)" Or str Like "*(*)" Then
                     str = str.Trim
+                    Dim Running As String = Relations.CurrentMethod
                     Relations.MakeVar = True
                     Relations.Input(str)
                     Relations.MakeVar = False
                     str = GetVal(Relations.CurrentMethod)
+                    Relations.CurrentMethod = Running
                     Ans &= str
                 ElseIf str Like "'*'" Then
                     str = str.Trim
@@ -411,10 +413,12 @@ Module Basic
                 str = str.Trim
                 If str Like "*.*(*)" Or str Like "*(*)" Then
                     str = str.Trim
+                    Dim Running As String = Relations.CurrentMethod
                     Relations.MakeVar = True
                     Relations.Input(str)
                     Relations.MakeVar = False
                     str = GetVal(Relations.CurrentMethod)
+                    Relations.CurrentMethod = Running
                     Ans &= str
                 ElseIf str Like "'*'" Then
                     str = str.Trim

@@ -37,8 +37,8 @@ Module Executor
                     Console.Clear()
                 Case Else
                     Dim MyChar As String = Instruction
-                    ' DelimBy(0) gets the text before the last '.' outside single quotes, and
-                    ' DelimBy(1) gets the rest, quote marks kept. Example:
+                    ' DelimBy(0) gets the text before the last '.' outside single quotes and
+                    ' parentheses, and DelimBy(1) gets the rest, quote marks kept. Example:
                     ' "Console.WriteLine('a.b')" gives "Console" and "WriteLine('a.b')".
                     Dim DelimBy As String() = {"", ""}
                     'Coordinates of char
@@ -67,7 +67,7 @@ Module Executor
                         If Char0 = "." And AmIInQuote = True Then
                             Dev &= Char0
                             'If current char is a fullstop and it is not in quote
-                        ElseIf Char0 = "." And AmIInQuote = False Then
+                        ElseIf Char0 = "." And AmIInQuote = False And Not Dev.Contains("(") Then
                             Dev = Dev.Trim
                             DelimBy(0) = Dev
                             Dev = ""
@@ -88,7 +88,11 @@ Module Executor
                         Case Is = "FileSystem"
                             ProcessFS(DelimBy(1))
                         Case Else
+                            ' The call sets CurrentMethod to its own name, so the running
+                            ' method's name is put back.
+                            Dim Running As String = CurrentMethod
                             Input(Instruction)
+                            CurrentMethod = Running
                     End Select
             End Select
             ' Anything with parentheses stops here, so a declaration or return containing a call

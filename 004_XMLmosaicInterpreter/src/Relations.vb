@@ -128,10 +128,10 @@ Module Relations
 
     Public Sub RetVal(stmt As String)
         Dim CodeOnColon As String = stmt
-        Dim ValOnSpace() As String = CodeOnColon.Split(" ")
+        Dim ValOnSpace() As String = CodeOnColon.Split(New Char() {" "c}, 2)
 
-        ' Only the token after the first space is used, so "return x" sets the method's variable
-        ' to x. The value itself must contain no spaces.
+        ' Everything after the first space is the value, so "return a + b" sets the method's
+        ' variable to a + b.
         Dim SetCommand As String = CurrentMethod & " = " & ValOnSpace(1)
         Basic.AssignVal(SetCommand)
     End Sub

@@ -24,17 +24,13 @@ Module Statements
         Dim ExprRight = MainPart(4)
         Dim Oper = MainPart(3)
         Oper = Oper.Trim
-        Dim valLeft As String
-        Dim valRight As String
         Dim stmt As String
         Dim res As Boolean
-        ' Both operands are re-read every pass, so the body can change the condition. The test
+        ' EvalStmt reads both operands every pass, so the body can change the condition. The test
         ' comes before the body, so the body may run zero times. The loop ends only when the
         ' condition turns true.
         Do
-            valLeft = StmtsGetVal(ExprLeft)
-            valRight = StmtsGetVal(ExprRight)
-            stmt = "if " & valLeft & " " & Oper & " " & valRight
+            stmt = "if " & ExprLeft & " " & Oper & " " & ExprRight
             res = EvalStmt(stmt)
             If res = True Then
                 Exit Do
@@ -52,16 +48,12 @@ Module Statements
         Dim ExprRight = MainPart(4)
         Dim Oper = MainPart(3)
         Oper = Oper.Trim
-        Dim valLeft As String
-        Dim valRight As String
         Dim stmt As String
         Dim res As Boolean
         ' Same form as do until, but the body repeats while the condition is true and the loop
         ' stops at the first false.
         Do
-            valLeft = StmtsGetVal(ExprLeft)
-            valRight = StmtsGetVal(ExprRight)
-            stmt = "if " & valLeft & " " & Oper & " " & valRight
+            stmt = "if " & ExprLeft & " " & Oper & " " & ExprRight
             res = EvalStmt(stmt)
             If res = True Then
                 StmtsExec(MainAndInstr(1))
@@ -164,22 +156,22 @@ Module Statements
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = ")" Or TShootRight = "!(" Then 'greater
+        ElseIf TShootRight = ")" Then 'greater
             If CDbl(valLeft) > CDbl(valRight) Then
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "(" Or TShootRight = "!)" Then '!>
+        ElseIf TShootRight = "(" Then 'less
             If CDbl(valLeft) < CDbl(valRight) Then
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = ")=" Then
+        ElseIf TShootRight = ")=" Or TShootRight = "!(" Then
             If CDbl(valLeft) >= CDbl(valRight) Then '>-
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "(=" Then
+        ElseIf TShootRight = "(=" Or TShootRight = "!)" Then
             If CDbl(valLeft) <= CDbl(valRight) Then '<-
                 res = True
             Else : res = False

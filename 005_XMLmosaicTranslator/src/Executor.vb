@@ -40,9 +40,10 @@ Module Executor
                 NewVar(Instruction)
             Else
                 If Instruction Like "return *" Or Instruction Like "Return *" Then
-                    Dim spl() As String = Instruction.Split(" ")
+                    ' The whole value after "return " is written, as an assignment's value is.
+                    Dim spl() As String = Instruction.Split(New Char() {" "c}, 2)
                     AddtoDest("Return ")
-                    AddtoDest(spl(1) & vbCr)
+                    AddtoDest(VBValue(spl(1)) & vbCr)
                 Else
                     ' Anything unrecognised emits nothing.
                     Exit Sub

@@ -50,16 +50,16 @@ Module Module1
         Catch ex As Exception
             MsgBox("Error Processing Source Code")
             MsgBox(ex.ToString)
+            ' Nothing is saved or reported as translated after a failed load.
+            Environment.Exit(1)
         End Try
     End Sub
 
     Sub ProcessClasses()
         Dim Sol As XElement = XElement.Load(SolAdd)
-        ' destname keeps only the text before the first dot in the whole path. "C:\work\demo.xml"
-        ' gives "C:\work\demo.vb", and a dot in a folder name cuts the path there.
-        Dim Sop() As String = SolAdd.Split(".")
-
-        destname = Sop(0) & ".vb"
+        ' destname is the project file's path with its extension changed: "C:\work\demo.xml"
+        ' gives "C:\work\demo.vb".
+        destname = IO.Path.ChangeExtension(SolAdd, ".vb")
 
         ' Creates or empties the output file up front; SaveCode replaces it with the full text
         ' later.

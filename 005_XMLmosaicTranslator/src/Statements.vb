@@ -124,13 +124,13 @@ Module Statements
             dests = value1 & " = " & value2 & " Then" & vbCr
         ElseIf oper = "!=" Then
             dests = value1 & " <> " & value2 & " Then" & vbCr
-        ElseIf oper = ")" Or oper = "!(" Then
+        ElseIf oper = ")" Then
             dests = value1 & " > " & value2 & " Then" & vbCr
-        ElseIf oper = "(" Or oper = "!)" Then
+        ElseIf oper = "(" Then
             dests = value1 & " < " & value2 & " Then" & vbCr
-        ElseIf oper = ")=" Then
+        ElseIf oper = ")=" Or oper = "!(" Then
             dests = value1 & " >= " & value2 & " Then" & vbCr
-        ElseIf oper = "(=" Then
+        ElseIf oper = "(=" Or oper = "!)" Then
             dests = value1 & " <= " & value2 & " Then" & vbCr
         ElseIf oper = "!)=" Then
             dests = value1 & " >= " & value2 & " = False Then" & vbCr
@@ -176,13 +176,13 @@ Module Statements
             dests = value1 & " = " & value2 & vbCr
         ElseIf oper = "!=" Then
             dests = value1 & " <> " & value2 & vbCr
-        ElseIf oper = ")" Or oper = "!(" Then
+        ElseIf oper = ")" Then
             dests = value1 & " > " & value2 & vbCr
-        ElseIf oper = "(" Or oper = "!)" Then
+        ElseIf oper = "(" Then
             dests = value1 & " < " & value2 & vbCr
-        ElseIf oper = ")=" Then
+        ElseIf oper = ")=" Or oper = "!(" Then
             dests = value1 & " >= " & value2 & vbCr
-        ElseIf oper = "(=" Then
+        ElseIf oper = "(=" Or oper = "!)" Then
             dests = value1 & " <= " & value2 & vbCr
         ElseIf oper = "!)=" Then
             dests = value1 & " >= " & value2 & " = False" & vbCr
