@@ -24,13 +24,12 @@ Module Statements
         Dim ExprRight = MainPart(4)
         Dim Oper = MainPart(3)
         Oper = Oper.Trim
-        Dim stmt As String
+        Dim stmt As String = "if " & ExprLeft & " " & Oper & " " & ExprRight
         Dim res As Boolean
         ' EvalStmt reads both operands every pass, so the body can change the condition. The test
         ' comes before the body, so the body may run zero times. The loop ends only when the
         ' condition turns true.
         Do
-            stmt = "if " & ExprLeft & " " & Oper & " " & ExprRight
             res = EvalStmt(stmt)
             If res = True Then
                 Exit Do
@@ -48,12 +47,11 @@ Module Statements
         Dim ExprRight = MainPart(4)
         Dim Oper = MainPart(3)
         Oper = Oper.Trim
-        Dim stmt As String
+        Dim stmt As String = "if " & ExprLeft & " " & Oper & " " & ExprRight
         Dim res As Boolean
         ' Same form as do until, but the body repeats while the condition is true and the loop
         ' stops at the first false.
         Do
-            stmt = "if " & ExprLeft & " " & Oper & " " & ExprRight
             res = EvalStmt(stmt)
             If res = True Then
                 StmtsExec(MainAndInstr(1))
