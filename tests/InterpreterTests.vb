@@ -23,8 +23,9 @@ Public Class InterpreterTests
     Console.WriteLine(msg);
     Console.WriteLine(r);
     Console.WriteLine(n - 10 / 4);
-    Console.WriteLine(2.5);", "Ada" & vbLf)
-        Assert.Equal({"Hi Ada, n is 14", "7.14159265358979", "11.5", "2.5"}, Printed)
+    Console.WriteLine(2.5);
+    Console.WriteLine('Side (cm)');", "Ada" & vbLf)
+        Assert.Equal({"Hi Ada, n is 14", "7.14159265358979", "11.5", "2.5", "Side (cm)"}, Printed)
     End Sub
 
     <Theory>

@@ -13,11 +13,11 @@ Module Basic
     ''' </summary>
     Public Strs As String = ""
     Public Sub ConsoleP(ByVal Member As String) 'Prints a Console Line
-        ' Splitting on both parentheses means "WriteLine(x)" gives parts(1) = "x". An argument
-        ' that contains ")" is cut at its first ")".
+        ' Splitting on both parentheses means "WriteLine(x)" gives parts(0) = "WriteLine". The
+        ' argument runs to the last ")", so "WriteLine('Side (cm)')" prints Side (cm).
         Dim parts = Member.Split("("c, ")"c)
         If parts(0) = "WriteLine" Then
-            Dim SP = parts(1)
+            Dim SP = Member.Substring(10, Member.LastIndexOf(")") - 10)
             Console.WriteLine(StmtsGetVal(SP))
             Exit Sub
         End If
