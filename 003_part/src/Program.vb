@@ -62,12 +62,10 @@ Module hello
         extclass.Receive() 'the existence of two subs called the same, they are separated with a namespace.class
         extclass.NameAge()
         Console.WriteLine("Enter your first name")
-        Dim lastname As String = Console.ReadLine()
+        Dim firstname As String = Console.ReadLine()
         Console.WriteLine("Enter your last name")
-        Dim nameonly As String = Console.ReadLine()
-        ' The first answer is held in lastname and goes to FullName's nameonly, so the first name
-        ' prints first; swapping the arguments would reverse the full name.
-        extclass.FullName(lastname, nameonly)
+        Dim lastname As String = Console.ReadLine()
+        extclass.FullName(firstname, lastname)
 
 
     End Sub
