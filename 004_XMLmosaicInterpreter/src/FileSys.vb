@@ -1,17 +1,16 @@
 Module FileSys
 
     ''' <summary>
-    ''' Splitting "Name(args)" on both parentheses puts the name in Limiter1(0) and the argument
-    ''' text in Limiter1(1). Unknown names do nothing.
+    ''' Splitting "Name(args)" on both parentheses puts the name in NameAndArgs(0) and the argument
+    ''' text in NameAndArgs(1). Unknown names do nothing.
     ''' </summary>
     Sub ProcessFS(ByVal MetCall As String)
-        Dim Limiter As String = MetCall
-        Dim Limiter1() As String = Limiter.Split("("c, ")"c)
-        Select Case Limiter1(0)
+        Dim NameAndArgs() As String = MetCall.Split("("c, ")"c)
+        Select Case NameAndArgs(0)
             Case Is = "WriteAllText"
-                WriteAll(Limiter1(1))
+                WriteAll(NameAndArgs(1))
             Case Is = "CreateDirectory"
-                CDir(Limiter1(1))
+                CDir(NameAndArgs(1))
             Case Else
                 'The pattern doesn't exist
         End Select
@@ -20,11 +19,11 @@ Module FileSys
     Sub WriteAll(ByVal params As String)
         ' Arguments are split on every comma. The third becomes a Boolean choosing append over
         ' overwrite.
-        Dim Parameters() As String = params.Split(CType(",", Char))
-        Dim URL As String = StmtsGetVal(Parameters(0).Trim)
+        Dim Parameters() As String = params.Split(","c)
+        Dim FilePath As String = StmtsGetVal(Parameters(0).Trim)
         Dim Content As String = StmtsGetVal(Parameters(1).Trim)
-        Dim AllText As Boolean = CType(StmtsGetVal(Parameters(2).Trim), Boolean)
-        My.Computer.FileSystem.WriteAllText(URL, Content, AllText)
+        Dim Append As Boolean = StmtsGetVal(Parameters(2).Trim)
+        My.Computer.FileSystem.WriteAllText(FilePath, Content, Append)
     End Sub
     Sub CDir(ByVal add As String)
         add = StmtsGetVal(add.Trim)

@@ -19,7 +19,7 @@ Module Math
     ''' "2*3" stays one token.
     ''' </summary>
     Sub MathExpr(ByVal expr As String)
-        Dim ExprParts() As String = expr.Split(CType(" ", Char))
+        Dim ExprParts() As String = expr.Split(" "c)
         Dim ch As String
         Dim Count As Integer = -1
         Dim gtCoor As Integer = ExprParts.Length - 1
@@ -53,16 +53,16 @@ Module Math
                 Continue Do
             End If
             If ch Like "Sqrt|*" Then
-                Dim parmm() As String = ch.Split(CType("|", Char))
-                If parmm(1) Like "[A-Z]*" Or parmm(1) Like "[a-z]*" Or parmm(1) Like "[A-Z]" Or parmm(1) Like "[a-z]" Then
-                    parmm(1) = parmm(1).Trim
-                    Dim HoldVal As Double = CType(GetVal(parmm(1)), Double)
+                Dim SqrtParts() As String = ch.Split("|"c)
+                If SqrtParts(1) Like "[A-Z]*" Or SqrtParts(1) Like "[a-z]*" Or SqrtParts(1) Like "[A-Z]" Or SqrtParts(1) Like "[a-z]" Then
+                    SqrtParts(1) = SqrtParts(1).Trim
+                    Dim HoldVal As Double = GetVal(SqrtParts(1))
                     expr1 &= CStr(System.Math.Sqrt(HoldVal)) & " "
                 Else
-                    expr1 &= CStr(System.Math.Sqrt(CType(parmm(1), Double))) & " "
+                    expr1 &= CStr(System.Math.Sqrt(SqrtParts(1))) & " "
                 End If
             ElseIf ch Like "Pi|*" Or ch Like "Pi|" Then
-                expr1 &= CType(3.1415926535897931, String) & " "
+                expr1 &= CStr(System.Math.PI) & " "
             ElseIf ch Like "[A-Z]*" Or ch Like "[a-z]*" Or ch Like "[A-Z]" Or ch Like "[a-z]" And Not ch Like "Sqrt|*" Then
                 expr1 &= GetVal(ch) & " "
             Else
@@ -89,7 +89,7 @@ Module Math
         If expr.EndsWith("+") Or expr.EndsWith("-") Then
             Exit Sub
         End If
-        Dim ExprParts() As String = expr.Split(CType(" ", Char))
+        Dim ExprParts() As String = expr.Split(" "c)
         Dim gtCoor As Integer = ExprParts.Length - 1
         Dim Count As Integer = -1
         Dim expr1 As String = ""
@@ -164,7 +164,7 @@ a:
             Exit Sub
         End If
 
-        Dim ExprParts() As String = expr.Split(CType(" ", Char))
+        Dim ExprParts() As String = expr.Split(" "c)
         Dim gtCoor As Integer = ExprParts.Length - 1
         Dim Count As Integer = -1
         Dim expr1 As String = ""
@@ -239,7 +239,7 @@ a:
             expr1 = expr1.Trim
             Ans = expr1
             ' An empty expression yields 0.
-            If Ans = "" Then Ans = CStr(0)
+            If Ans = "" Then Ans = "0"
         End If
 
 
@@ -250,18 +250,18 @@ a:
     ''' </summary>
     Function eval(ByVal expr As String) As Double
         expr = expr.Trim
-        Dim ExprParts() As String = expr.Split(CType(" ", Char))
+        Dim ExprParts() As String = expr.Split(" "c)
         ExprParts(0) = ExprParts(0).Trim
         ExprParts(2) = ExprParts(2).Trim
         Dim RetVal As Double
         If ExprParts(1) = "*" Then
-            RetVal = Arit.Multiply(CType(ExprParts(0), Double), CType(ExprParts(2), Double))
+            RetVal = Arit.Multiply(ExprParts(0), ExprParts(2))
         ElseIf ExprParts(1) = "/" Then
-            RetVal = Arit.Divide(CType(ExprParts(0), Double), CType(ExprParts(2), Double))
+            RetVal = Arit.Divide(ExprParts(0), ExprParts(2))
         ElseIf ExprParts(1) = "+" Then
-            RetVal = Arit.Add(CType(ExprParts(0), Double), CType(ExprParts(2), Double))
+            RetVal = Arit.Add(ExprParts(0), ExprParts(2))
         ElseIf ExprParts(1) = "-" Then
-            RetVal = Arit.Subtract(CType(ExprParts(0), Double), CType(ExprParts(2), Double))
+            RetVal = Arit.Subtract(ExprParts(0), ExprParts(2))
         End If
 
         Return RetVal
