@@ -36,22 +36,21 @@ Module Executor
                 Case Instruction.Contains("Console.Clear()")
                     Console.Clear()
                 Case Else
-                    Dim MyChar As String = Instruction
                     ' DelimBy(0) gets the text before the last '.' outside single quotes and
                     ' parentheses, and DelimBy(1) gets the rest, quote marks kept. Example:
                     ' "Console.WriteLine('a.b')" gives "Console" and "WriteLine('a.b')".
                     Dim DelimBy As String() = {"", ""}
                     'Coordinates of char
                     Dim Count As Integer = -1
-                    Dim gtCoor As Integer = MyChar.Length - 1
-                    Dim Dev As String = ""
+                    Dim gtCoor As Integer = Instruction.Length - 1
+                    Dim Piece As String = ""
                     Dim Char0 As String = ""
                     Dim AmIInQuote As Boolean = False
                     'This is our counter loop
                     Do Until Count = gtCoor
                         Count += 1
                         'Start assigning values to our char starting from zero
-                        Char0 = MyChar(Count)
+                        Char0 = Instruction(Count)
                         'check if current char matches a quotation mark
                         If Char0 = Chr(39) Then
                             'Basically, the first time the first quote mark is counted, the next block of code will be executed
@@ -65,19 +64,19 @@ Module Executor
                         End If
                         'If current Char is a fullstop
                         If Char0 = "." And AmIInQuote = True Then
-                            Dev &= Char0
+                            Piece &= Char0
                             'If current char is a fullstop and it is not in quote
-                        ElseIf Char0 = "." And AmIInQuote = False And Not Dev.Contains("(") Then
-                            Dev = Dev.Trim
-                            DelimBy(0) = Dev
-                            Dev = ""
+                        ElseIf Char0 = "." And AmIInQuote = False And Not Piece.Contains("(") Then
+                            Piece = Piece.Trim
+                            DelimBy(0) = Piece
+                            Piece = ""
                         Else
-                            Dev &= Char0
+                            Piece &= Char0
                         End If
                         If Count = gtCoor Then
-                            Dev = Dev.Trim
-                            DelimBy(1) = Dev
-                            Dev = ""
+                            Piece = Piece.Trim
+                            DelimBy(1) = Piece
+                            Piece = ""
                         End If
                     Loop
                     ' With no '.' outside quotes, DelimBy(0) stays empty and the whole statement

@@ -11,14 +11,12 @@ Module Module1
 
     Public Sub LoadFile()
         Try
-            Dim str As String
             Dim xmlD As XElement
             Dim ClassCode As String
             Dim clsD As XElement
             Dim xml As XElement
             Console.WriteLine("Enter the address of the solution xml file")
-            str = Console.ReadLine
-            SolAdd = str
+            SolAdd = Console.ReadLine
             xml = XElement.Load(SolAdd)
             ' CStr on an XElement gives its text, so the text of the StartClass elements is used
             ' as the path of the class file.
@@ -52,9 +50,8 @@ Module Module1
         ' Only the text between the first brace and the next one is run, so a brace inside the
         ' code ends the block. Line feeds are dropped without a separator, so every statement must
         ' end with ';'.
-        Dim ProgCode1() As String = Code.Split(CType("{}", Char()))
-        Dim ProgCode0 As String = ProgCode1(1)
-        Dim ProgCode() As String = ProgCode0.Split(CType(vbLf, Char))
+        Dim BraceParts() As String = Code.Split(CType("{}", Char()))
+        Dim ProgCode() As String = BraceParts(1).Split(CType(vbLf, Char))
         Dim Instructions As String = ""
         For Each line As String In ProgCode
             Instructions &= line

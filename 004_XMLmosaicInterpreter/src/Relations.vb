@@ -10,8 +10,8 @@ Module Relations
     Public Sub Input(Request As String)
         Dim FullName, params As String
         Dim NameAndParam = Request.Split(New Char() {"("c, ")"c})
-        FullName = (NameAndParam(0))
-        params = (NameAndParam(1))
+        FullName = NameAndParam(0)
+        params = NameAndParam(1)
         FindMethod(FullName, params) 'gets current method in CurrentMethod
     End Sub
 
@@ -34,10 +34,7 @@ Module Relations
         ' The Include elements are joined into one text whose entries end with ";". Line breaks
         ' are removed first so an entry may span lines.
         root.Add(From el In SolFile.Elements("Include"))
-        Dim IxX = root 'file
-
-        Dim xxx = IxX.Value
-        Dim LinesSol() As String = xxx.Split(Chr(10))
+        Dim LinesSol() As String = root.Value.Split(vbLf)
         Dim SolLines = "" 'solution lines 
         For Each line In LinesSol
             SolLines &= line
@@ -50,8 +47,7 @@ Module Relations
             ' Each entry reads "Include path". The file name after the last "\" must equal
             ' ClassName & ".xml".
             If line Like ("Include*") Then
-                Dim ClassLineWithAdd = line
-                Dim AddAndName() As String = ClassLineWithAdd.Split(" ")
+                Dim AddAndName() As String = line.Split(" ")
                 Dim Add_ClassName = AddAndName(1) 'gets add (possible class)
                 Dim ClassAddFrags() = Add_ClassName.Split("\")
                 Dim ClassNameAndExt = ClassAddFrags(ClassAddFrags.Length - 1)
@@ -115,20 +111,16 @@ Module Relations
     Public Function GetCode(Methodname As String, ClassFile As XElement) As String 'method code
         Dim root As New XElement("root")
         root.Add(From el In ClassFile.Elements("Method").Elements("Name") Where el.Value = Methodname Select el.Attribute("id").Value)
-        Dim MethId = root
         ' Converting the element reads its text. An unknown method name leaves it empty and the
         ' Integer conversion throws.
-        Dim id As Integer = MethId
+        Dim id As Integer = root
         Dim root1 As New XElement("root")
         root1.Add(From el In ClassFile.Elements("Method").Elements("Code") Where el.Attribute("id") = id.ToString Select el)
-        Dim Code = root1 'stmt and locals
-        Dim Meth As String = Code
-        Return Meth
+        Return root1 'stmt and locals
     End Function
 
     Public Sub RetVal(stmt As String)
-        Dim CodeOnColon As String = stmt
-        Dim ValOnSpace() As String = CodeOnColon.Split(New Char() {" "c}, 2)
+        Dim ValOnSpace() As String = stmt.Split(New Char() {" "c}, 2)
 
         ' Everything after the first space is the value, so "return a + b" sets the method's
         ' variable to a + b.
