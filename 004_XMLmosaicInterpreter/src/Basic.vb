@@ -58,8 +58,8 @@ Module Basic
         ' expected, otherwise the digits run together.
         Dim xcount = <root><%= From el In myXML.Elements("Counter").Elements("Count") Select el %></root>
         Dim count As Integer = CInt(xcount)
-        Dim newcount = ""
-        newcount &= "<Variables>" & vbCr & "<Type>XMLmosaic Variables</Type>" & vbCr
+        Dim NewVars = ""
+        NewVars &= "<Variables>" & vbCr & "<Type>XMLmosaic Variables</Type>" & vbCr
         Dim i As Integer = 0
         ' Entries are copied by id from 1 to count, so ids must run from 1 with no gaps. With
         ' count = 0 nothing is copied.
@@ -76,24 +76,22 @@ Module Basic
                                <Type id=<%= i %>><%= xvartype %></Type>
                                <Value id=<%= i %>><%= xvarvalue %></Value>
                            </Var>
-            newcount &= XMLentry.ToString & vbCr
+            NewVars &= XMLentry.ToString & vbCr
         Loop
         i += 1
         ' A new variable starts with a single space as its value, not an empty string.
-        Dim nv = " "
         Dim NewXMLentry = <Var>
                               <Name id=<%= i %>><%= Name %></Name>
                               <Type id=<%= i %>><%= Type %></Type>
-                              <Value id=<%= i %>><%= nv %></Value>
+                              <Value id=<%= i %>><%= " " %></Value>
                           </Var>
         Dim UpdatedCount = <Counter>
                                <Count><%= i %></Count>
                            </Counter>
         ' The Counter is written after the Var entries and holds the new highest id. For example,
         ' 3 existing entries give a new id of 4 and a Count of 4.
-        newcount &= NewXMLentry.ToString & vbCr & UpdatedCount.ToString & vbCr & "</Variables>"
-        My.Computer.FileSystem.WriteAllText(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\XMLO\vars.xml", newcount, False)
-        Exit Sub
+        NewVars &= NewXMLentry.ToString & vbCr & UpdatedCount.ToString & vbCr & "</Variables>"
+        My.Computer.FileSystem.WriteAllText(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\XMLO\vars.xml", NewVars, False)
     End Sub
     Public Sub AssignVal(ByVal assignment As String)
         Dim arr(1) As String : arr(0) = "" : arr(1) = ""
@@ -229,16 +227,15 @@ Module Basic
         Dim myXML = XElement.Load(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\XMLO\vars.xml")
         Dim xcount = <root><%= From el In myXML.Elements("Counter").Elements("Count") Select el %></root>
         Dim count As Integer = CInt(xcount)
-        Dim ass = assignment
-        Dim newAss As String() = ass.Split(New Char() {"="c}, 2)
-        newAss(0) = newAss(0).Trim(" "c)
-        newAss(1) = newAss(1).Trim(" "c)
-        Dim newcount = ""
-        newcount &= "<Variables>" & vbCr & "<Type>XMLmosaic Variables</Type>" & vbCr
+        Dim NameValue As String() = assignment.Split(New Char() {"="c}, 2)
+        NameValue(0) = NameValue(0).Trim(" "c)
+        NameValue(1) = NameValue(1).Trim(" "c)
+        Dim NewVars = ""
+        NewVars &= "<Variables>" & vbCr & "<Type>XMLmosaic Variables</Type>" & vbCr
         Dim i As Integer = 0
         ' If two entries share the name, their ids are joined, for example 2 and 5 become "25".
         ' The id must also exist, or CInt throws.
-        Dim allvarXNm = <root><%= From el In myXML.Elements("Var").Elements("Name") Where el.Value = newAss(0) Select el.Attribute("id").Value %></root>
+        Dim allvarXNm = <root><%= From el In myXML.Elements("Var").Elements("Name") Where el.Value = NameValue(0) Select el.Attribute("id").Value %></root>
         Dim varid As Integer = CInt(allvarXNm)
         ' Entries before the assigned id are copied unchanged. When varid is 1 this loop does not
         ' run.
@@ -255,7 +252,7 @@ Module Basic
                                <Type id=<%= i %>><%= xvartype %></Type>
                                <Value id=<%= i %>><%= xvarvalue %></Value>
                            </Var>
-            newcount &= XMLentry.ToString & vbCr
+            NewVars &= XMLentry.ToString & vbCr
         Loop
         i += 1
         Dim xaNameEl = <root><%= From el In myXML.Elements("Var").Elements("Name") Where CStr(el.Attribute("id")) = i.ToString Select el %></root>
@@ -265,51 +262,42 @@ Module Basic
         Dim AssignedEntry As XElement
         If xatype = "string" Then
             ' Strings are stored without their surrounding quotes.
-            newAss(1) = newAss(1).Trim("'"c)
-            Dim si = newAss(1)
-            Dim NewXMLentry = <Var>
+            NameValue(1) = NameValue(1).Trim("'"c)
+            AssignedEntry = <Var>
                                   <Name id=<%= i %>><%= xavname %></Name>
                                   <Type id=<%= i %>><%= xatype %></Type>
-                                  <Value id=<%= i %>><%= si %></Value>
+                                  <Value id=<%= i %>><%= NameValue(1) %></Value>
                               </Var>
-            AssignedEntry = NewXMLentry
         ElseIf xatype = "integer" Then
             ' CInt rounds a fractional value to the nearest integer, with halves going to the even
             ' neighbour, so "2.5" is stored as 2.
-            Dim ai = CInt(newAss(1))
-            Dim NewXMLentry = <Var>
+            AssignedEntry = <Var>
                                   <Name id=<%= i %>><%= xavname %></Name>
                                   <Type id=<%= i %>><%= xatype %></Type>
-                                  <Value id=<%= i %>><%= ai %></Value>
+                                  <Value id=<%= i %>><%= CInt(NameValue(1)) %></Value>
                               </Var>
-            AssignedEntry = NewXMLentry
         ElseIf xatype = "double" Then
-            Dim al = CDbl(newAss(1))
-            Dim NewXMLentry = <Var>
+            AssignedEntry = <Var>
                                   <Name id=<%= i %>><%= xavname %></Name>
                                   <Type id=<%= i %>><%= xatype %></Type>
-                                  <Value id=<%= i %>><%= al %></Value>
+                                  <Value id=<%= i %>><%= CDbl(NameValue(1)) %></Value>
                               </Var>
-            AssignedEntry = NewXMLentry
         ElseIf xatype = "boolean" Then
-            Dim bl = CBool(newAss(1))
-            Dim NewXMLentry = <Var>
+            AssignedEntry = <Var>
                                   <Name id=<%= i %>><%= xavname %></Name>
                                   <Type id=<%= i %>><%= xatype %></Type>
-                                  <Value id=<%= i %>><%= bl %></Value>
+                                  <Value id=<%= i %>><%= CBool(NameValue(1)) %></Value>
                               </Var>
-            AssignedEntry = NewXMLentry
         Else
             ' An entry with an unrecognized type keeps its name and type, but its value becomes
             ' empty.
-            Dim NewXMLentry = <Var>
+            AssignedEntry = <Var>
                                   <Name id=<%= i %>><%= xavname %></Name>
                                   <Type id=<%= i %>><%= xatype %></Type>
                                   <Value id=<%= i %>><%= "" %></Value>
                               </Var>
-            AssignedEntry = NewXMLentry
         End If
-        newcount &= AssignedEntry.ToString & vbCr
+        NewVars &= AssignedEntry.ToString & vbCr
         ' The remaining entries up to count are copied, so the written Count equals the old Count.
         Do Until i = count
             i += 1
@@ -324,14 +312,13 @@ Module Basic
                                   <Type id=<%= i %>><%= atype %></Type>
                                   <Value id=<%= i %>><%= avalue %></Value>
                               </Var>
-            newcount &= NewXMLentry.ToString & vbCr
+            NewVars &= NewXMLentry.ToString & vbCr
         Loop
         Dim UpdatedCount = <Counter>
                                <Count><%= i %></Count>
                            </Counter>
-        newcount &= UpdatedCount.ToString & vbCr & "</Variables>"
-        My.Computer.FileSystem.WriteAllText(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\XMLO\vars.xml", newcount, False)
-        Exit Sub
+        NewVars &= UpdatedCount.ToString & vbCr & "</Variables>"
+        My.Computer.FileSystem.WriteAllText(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\XMLO\vars.xml", NewVars, False)
     End Sub
     Public Function GetVal(ByVal VarName As String)
         Dim myXML = XElement.Load(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\XMLO\vars.xml")
@@ -435,6 +422,5 @@ Module Basic
             End If
         Loop
         Strs = Ans
-        Exit Sub
     End Sub
 End Module

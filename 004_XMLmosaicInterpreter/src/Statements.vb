@@ -95,19 +95,15 @@ Module Statements
     End Sub
 
     Public Function EvalStmt(stmt As String) As Boolean
-        Dim s As String = stmt
-        Dim StmtParts() As String = s.Split(" ")
+        Dim StmtParts() As String = stmt.Split(" ")
         Dim Pos As Integer = 0
         Dim PosIfThen As Integer = StmtParts.Length - 1
         Dim FoundCompOp As Boolean = False
         Dim CompOpPos As Integer
-        Dim ExLeft As String
-        Dim ExRight As String
         ' Token 0 is "if" or "elseif", so the search starts at 1. The operator must be a separate
         ' token, or the search runs past the array and throws.
         Do
             Pos += 1
-            StmtParts(Pos).Trim()
             If StmtParts(Pos).Trim = "==" Or StmtParts(Pos).Trim = "!=" Or StmtParts(Pos).Trim = ")" Or StmtParts(Pos).Trim = "!(" Or StmtParts(Pos).Trim = "(" Or StmtParts(Pos).Trim = "!)" Or StmtParts(Pos).Trim = ")=" Or StmtParts(Pos).Trim = "(=" Or StmtParts(Pos).Trim = "!)=" Or StmtParts(Pos).Trim = "!(=" Or StmtParts(Pos).Trim = "like" Or StmtParts(Pos).Trim = "!like" Then '==
                 CompOpPos = Pos
                 FoundCompOp = True
@@ -134,63 +130,61 @@ Module Statements
             ExprRight &= StmtParts(Pos).Trim & " "
         Loop
 
-        ExLeft = ExprLeft.Trim
-        ExRight = ExprRight.Trim
-        Dim TShootRight = StmtParts(CompOpPos)
-        Dim valLeft As String = StmtsGetVal(ExLeft.Trim)
-        Dim valRight As String = StmtsGetVal(ExRight.Trim)
+        Dim CompOp = StmtParts(CompOpPos)
+        Dim valLeft As String = StmtsGetVal(ExprLeft.Trim)
+        Dim valRight As String = StmtsGetVal(ExprRight.Trim)
 
         Dim res As Boolean
-        TShootRight = TShootRight.Trim
-        If TShootRight = "==" Then
+        CompOp = CompOp.Trim
+        If CompOp = "==" Then
             ' Equality compares text. Numeric literals are normalised by StmtsGetVal first, so
             ' "5.0" == "5" is true.
             If valLeft = valRight Then '==
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "!=" Then '!=
+        ElseIf CompOp = "!=" Then '!=
             If Not (valLeft = valRight) Then
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = ")" Then 'greater
+        ElseIf CompOp = ")" Then 'greater
             If CDbl(valLeft) > CDbl(valRight) Then
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "(" Then 'less
+        ElseIf CompOp = "(" Then 'less
             If CDbl(valLeft) < CDbl(valRight) Then
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = ")=" Or TShootRight = "!(" Then
+        ElseIf CompOp = ")=" Or CompOp = "!(" Then
             If CDbl(valLeft) >= CDbl(valRight) Then '>-
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "(=" Or TShootRight = "!)" Then
+        ElseIf CompOp = "(=" Or CompOp = "!)" Then
             If CDbl(valLeft) <= CDbl(valRight) Then '<-
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "!)=" Then
+        ElseIf CompOp = "!)=" Then
             If Not (CDbl(valLeft) >= CDbl(valRight)) Then '!>-
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "!(=" Then
+        ElseIf CompOp = "!(=" Then
             If Not (CDbl(valLeft) <= CDbl(valRight)) Then '!<-
                 res = True
             Else : res = False
             End If
-        ElseIf TShootRight = "like" Then
+        ElseIf CompOp = "like" Then
             If valLeft Like valRight Then
                 res = True
             Else
                 res = False
             End If
-        ElseIf TShootRight = "!like" Then
+        ElseIf CompOp = "!like" Then
             If Not (valLeft Like valRight) Then
                 res = True
             Else
