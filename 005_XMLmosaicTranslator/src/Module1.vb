@@ -15,8 +15,8 @@ Module Module1
         System.Console.WriteLine("Do you want to translate an XMLmosaic Source File to VB first Or you want to compile an exisiting VB File?")
         System.Console.WriteLine("1. Translate XMLmosaic to VB then option to Compile VB to .NET Assembly")
         System.Console.WriteLine("2. Compile existing VB from previous translation to .NET Assembly direcctly")
-        Dim Sop As String = System.Console.ReadLine
-        If Sop = "1" Then
+        Dim Choice As String = System.Console.ReadLine
+        If Choice = "1" Then
             Dim SolPath As String
             System.Console.WriteLine("Please enter the address of the solution file")
             SolPath = System.Console.ReadLine
@@ -27,13 +27,13 @@ Module Module1
             System.Console.WriteLine("Do you want to compile the VB file produced ?")
             System.Console.WriteLine("1. yes")
             System.Console.WriteLine("2. no.")
-            Dim snp As String = System.Console.ReadLine
-            If snp = "1" Then
+            Dim CompileChoice As String = System.Console.ReadLine
+            If CompileChoice = "1" Then
                 CompileVBtoNET.Menu()
             End If
             System.Console.ReadKey()
         Else
-            If Sop = "2" Then
+            If Choice = "2" Then
                 CompileVBtoNET.Menu()
             End If
         End If
@@ -41,8 +41,7 @@ Module Module1
 
     Sub LoadFile(ByVal SolPath As String)
         Try
-            Dim Temp As String = SolPath
-            SolAdd = Temp
+            SolAdd = SolPath
             ' Parsing here first means a malformed project file reaches the message boxes before
             ' the output file is touched.
             Dim Sol As XElement = XElement.Load(SolAdd)
@@ -65,65 +64,63 @@ Module Module1
         ' later.
         My.Computer.FileSystem.WriteAllText(destname, "", False)
 
-        Dim cll As XElement = New XElement(XName.Get("Root", ""), From el In Sol.Elements(XName.Get("Include", ""))
+        Dim Includes As XElement = New XElement("Root", From el In Sol.Elements("Include")
                    Select el)
         ' Converting to String joins the text of all Include elements. Entries therefore read like
         ' "Include path;", and a path must not contain spaces.
-        Dim ClsGrid As String = cll
-        Dim xll() As String = ClsGrid.Split(vbLf)
+        Dim IncludeText As String = Includes
+        Dim IncludeLines() As String = IncludeText.Split(vbLf)
         Dim total As String = ""
-        For Each itm As String In xll
+        For Each itm As String In IncludeLines
             total = total & itm
         Next
-        Dim lis() As String = total.Split(";")
-        For Each itm As String In lis
+        Dim Entries() As String = total.Split(";")
+        For Each itm As String In Entries
             itm = itm.Trim()
             If itm Like "Include*" Then
-                Dim spf() As String = itm.Split(" ")
-                Dim clss As String = spf(1)
+                Dim Words() As String = itm.Split(" ")
+                Dim ClassPath As String = Words(1)
                 ' ClassList is never cleared. Its leading comma gives the empty entry that is
                 ' skipped below.
-                ClassList = ClassList & "," & clss
+                ClassList = ClassList & "," & ClassPath
             End If
         Next
 
-        Dim lss() As String = ClassList.Split(",")
-        For Each itm As String In lss
+        Dim ClassPaths() As String = ClassList.Split(",")
+        For Each itm As String In ClassPaths
             If itm = "" Then
                 Continue For
             End If
             Dim MethodId As Integer
-            Dim btb() As String = itm.Split("\")
-            Dim pot As Integer = btb.Length - 1
+            Dim PathParts() As String = itm.Split("\")
+            Dim LastIndex As Integer = PathParts.Length - 1
 
             ClassAddr = itm
             ' The module name is the file name up to its first dot, so "C:\src\Calc.xml" gives
             ' "Calc".
-            Dim tmpnam() As String = btb(pot).Split(".")
-            Dim ClassName As String = tmpnam(0)
-            Dim rtb As New Windows.Forms.RichTextBox
+            Dim NameParts() As String = PathParts(LastIndex).Split(".")
+            Dim ClassName As String = NameParts(0)
             ClassNam = ClassName
 
             ' A relative class path resolves against the working directory, not the project file's
             ' folder.
             Dim ClaFile As XElement = XElement.Load(itm)
-            Dim Counter As XElement = New XElement(XName.Get("Root", ""), From el In ClaFile.Elements(XName.Get("Counter", "")).Elements(XName.Get("Count", ""))
+            Dim Counter As XElement = New XElement("Root", From el In ClaFile.Elements("Counter").Elements("Count")
                        Select el)
 
             ' The text of every Count element is joined before parsing, so counts "3" and "4" read
             ' as 34. Non-numeric text throws and is caught in LoadFile.
-            Dim cou As Integer = Counter
+            Dim MethodCount As Integer = Counter
 
             AddtoDest("Module " & ClassName & vbCr & vbCr)
             MethodId = 0
             ' Methods are fetched by id 1 through Count, so ids must have no gaps. A missing id
             ' yields empty code, and Run then fails on Decl(1).
-            Do Until MethodId = cou
+            Do Until MethodId = MethodCount
                 MethodId = MethodId + 1
                 ' Duplicate ids have their Code text joined into one string.
-                Dim CCodes As XElement = New XElement(XName.Get("Root", ""), From el In ClaFile.Elements(XName.Get("Method", "")).Where(Function(el) CStr(el.Attribute("id")) = MethodId.ToString()).Elements(XName.Get("Code", ""))
+                Dim CCodes As XElement = New XElement("Root", From el In ClaFile.Elements("Method").Where(Function(el) CStr(el.Attribute("id")) = MethodId.ToString()).Elements("Code")
                         Select el)
-                Dim CC As String = CCodes
                 Run(CCodes)
             Loop
             AddtoDest("End Module" & vbCr & vbCr & vbCr)
@@ -140,10 +137,9 @@ Module Module1
     ''' ends at the first "}", so it cannot hold braces.
     ''' </summary>
     Sub Run(ByVal Code As String)
-        Dim arrGrid As String = Code
-        Dim DecVl() As String = arrGrid.Split("{"c, "}"c)
-        Dim Decls() As String = DecVl(0).Split("("c, ")"c)
-        Dim Decl() As String = Decls(0).Split(" ")
+        Dim HeadAndBody() As String = Code.Split("{"c, "}"c)
+        Dim HeadParts() As String = HeadAndBody(0).Split("("c, ")"c)
+        Dim Decl() As String = HeadParts(0).Split(" ")
         Decl(0) = Decl(0).Trim()
 
         If Decl(0) = "void" Then
@@ -153,9 +149,9 @@ Module Module1
         End If
         AddtoDest(Decl(1) & "(")
         Dim Temp As String = ""
-        If Decls(1) = "" Or Decls(1) = " " Then
+        If HeadParts(1) = "" Or HeadParts(1) = " " Then
         Else
-            Dim nxt() As String = Decls(1).Split(";")
+            Dim nxt() As String = HeadParts(1).Split(";")
             For Each itm As String In nxt
                 itm = itm.Trim()
                 If Not itm = "" Then
@@ -206,12 +202,11 @@ Module Module1
                 End If
             End If
         End If
-        Dim SRCgrid As String = DecVl(1)
         ' XML parsing turns line breaks into line feeds, so dropping them joins the body into one
         ' line. Only ";" separates instructions.
-        Dim xsrc() As String = SRCgrid.Split(vbLf)
+        Dim BodyLines() As String = HeadAndBody(1).Split(vbLf)
         Dim TotalSRC As String = ""
-        For Each itm As String In xsrc
+        For Each itm As String In BodyLines
             TotalSRC = TotalSRC & itm
         Next
 
