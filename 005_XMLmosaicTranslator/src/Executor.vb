@@ -26,11 +26,11 @@ Module Executor
             ElseIf Instruction.Contains("Console.Clear()") Then
                 AddtoDest("Console.Clear()" & vbCr)
             Else
-                Dim sp3() As String = Instruction.Split(New Char() {"."c}, 2)
-                If sp3(0) = "Console" Then
-                    ConsoleP(sp3(1))
-                ElseIf sp3(0) = "FileSystem" Then
-                    ProcessFS(sp3(1))
+                Dim ClassAndMember() As String = Instruction.Split(New Char() {"."c}, 2)
+                If ClassAndMember(0) = "Console" Then
+                    ConsoleP(ClassAndMember(1))
+                ElseIf ClassAndMember(0) = "FileSystem" Then
+                    ProcessFS(ClassAndMember(1))
                 Else
                     Input(Instruction)
                 End If

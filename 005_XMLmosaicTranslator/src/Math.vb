@@ -15,8 +15,8 @@ Module Math
             i = i + 1
 
             If arr(i) Like "Sqrt|*" Then
-                Dim bp() As String = arr(i).Split("|")
-                Sol = Sol + "System.Math.Sqrt(" & bp(1) & ") "
+                Dim SqrtParts() As String = arr(i).Split("|")
+                Sol = Sol + "System.Math.Sqrt(" & SqrtParts(1) & ") "
             Else
                 If arr(i) Like "Pi|*" Or arr(i) Like "Pi|" Then
                     Sol = Sol + "System.Math.PI "

@@ -9,12 +9,11 @@ Module Relations
     ''' quotes.
     ''' </summary>
     Sub Input(ByVal Request As String)
-        Dim dots() As String = Request.Split("("c, ")"c)
-        Dim Cldr As String = dots(0)
-        Cldr = Cldr.Trim
-        Dim clds() As String = Cldr.Split(".")
-        Dim cods As String = dots(1)
-        Dim codeCuts() As String = cods.Split(",")
+        Dim NameAndArgs() As String = Request.Split("("c, ")"c)
+        Dim FullName As String = NameAndArgs(0)
+        FullName = FullName.Trim
+        Dim ClassAndMeth() As String = FullName.Split(".")
+        Dim codeCuts() As String = NameAndArgs(1).Split(",")
         Dim codes As String = ""
         For Each itm As String In codeCuts
             If itm.Contains("'") Then
@@ -29,11 +28,11 @@ Module Relations
         codes = codes.Trim
         codes = codes.Trim(",")
 
-        clds(0) = clds(0).Trim
-        If clds(0) = ClassNam Then
-            AddtoDest(clds(1))
+        ClassAndMeth(0) = ClassAndMeth(0).Trim
+        If ClassAndMeth(0) = ClassNam Then
+            AddtoDest(ClassAndMeth(1))
         Else
-            AddtoDest(Cldr)
+            AddtoDest(FullName)
         End If
         AddtoDest("(" & codes & ")" & vbCr)
     End Sub

@@ -17,9 +17,8 @@ Module Statements
     End Sub
     Public Sub ProcessDU(DUStmt As String)
         DUStmt = DUStmt.Trim
-        Dim WorkString As String = DUStmt
         Dim Instructions() As String 'The condition and the statements of the loop
-        Instructions = WorkString.Split("["c, "]"c)
+        Instructions = DUStmt.Split("["c, "]"c)
         Dim afterstmt As String = Instructions(0)
         ' Exactly single spaces are required, since the condition is read by fixed positions: do,
         ' until/while, value1, operator, value2.
@@ -40,9 +39,8 @@ Module Statements
     End Sub
     Public Sub ProcessDW(DWStmt As String)
         DWStmt = DWStmt.Trim
-        Dim WorkString As String = DWStmt
         Dim Instructions() As String 'The condition and the statements of the loop
-        Instructions = WorkString.Split("["c, "]"c)
+        Instructions = DWStmt.Split("["c, "]"c)
         Dim afterstmt As String = Instructions(0)
         Dim work() As String = afterstmt.Split(" ")
         Dim value1 As String = work(2)
@@ -59,11 +57,10 @@ Module Statements
     End Sub
     Public Sub ProcessIf(IfStmt As String)
         IfStmt = IfStmt.Trim
-        Dim WorkString As String = IfStmt
         ' Bodies must not contain brackets, because splitting on both "[" and "]" does not track
         ' nesting. Parts alternate condition, body, and the last part is the text after the final
         ' "]". For example, "if a == 1 [x:y]else[z]" gives "if a == 1 ", "x:y", "else", "z", "".
-        Dim Parts() As String = WorkString.Split("["c, "]"c)
+        Dim Parts() As String = IfStmt.Split("["c, "]"c)
         Dim MaxIndex As Integer = Parts.Length - 2
         Dim ExpPt As String
         Dim ExpIndex As Integer = -1
@@ -94,8 +91,7 @@ Module Statements
 
     Public Function EvalStmt(stmt As String) As String
         'eval expression
-        Dim WorkString As String = stmt
-        Dim exparray() As String = WorkString.Split(" ")
+        Dim exparray() As String = stmt.Split(" ")
         Dim value1 As String = exparray(1)
         Dim value2 As String = exparray(3)
         Dim oper As String = exparray(2)
@@ -107,7 +103,6 @@ Module Statements
             value1 = Chr(34) & value1 & Chr(34)
         ElseIf Not value1.Contains("'") Then
             value1 = value1.Trim
-            value1 = value1
         End If
 
         If value2.Contains("'") Then
@@ -116,7 +111,6 @@ Module Statements
             value2 = Chr(34) & value2 & Chr(34)
         ElseIf Not value2.Contains("'") Then
             value2 = value2.Trim
-            value2 = value2
         End If
         oper = oper.Trim
         Dim dests As String = ""
@@ -148,8 +142,7 @@ Module Statements
     ''' </summary>
     Public Function EvalStmt2(stmt As String) As String
         'eval expression
-        Dim WorkString As String = stmt
-        Dim exparray() As String = WorkString.Split(" ")
+        Dim exparray() As String = stmt.Split(" ")
         Dim value1 As String = exparray(1)
         Dim value2 As String = exparray(3)
         Dim oper As String = exparray(2)
@@ -159,7 +152,6 @@ Module Statements
             value1 = Chr(34) & value1 & Chr(34)
         ElseIf Not value1.Contains("'") Then
             value1 = value1.Trim
-            value1 = value1
         End If
 
         If value2.Contains("'") Then
@@ -168,7 +160,6 @@ Module Statements
             value2 = Chr(34) & value2 & Chr(34)
         ElseIf Not value2.Contains("'") Then
             value2 = value2.Trim
-            value2 = value2
         End If
         oper = oper.Trim
         Dim dests As String = ""
@@ -197,12 +188,9 @@ Module Statements
     End Function
     Public Sub StmtsExec(Instructions As String)
         Dim arr1() As String
-        Dim WorkString As String
-
-        WorkString = Instructions
         ' The text is split on every colon, including one inside a quoted value. Empty pieces are
         ' still passed to Process.
-        arr1 = WorkString.Split(":")
+        arr1 = Instructions.Split(":")
         Dim instruction As String
         For Each instruction In arr1
             Process(instruction)
