@@ -173,7 +173,7 @@ Module EBNFGen
 
         Dim s2() As String = code2.Split(" ".ToCharArray())
         Dim idx As String 'currect index
-        Dim ident As String = "" 'identifiers, previously lvl
+        Dim ident As String = "" 'identifiers
         Dim j2 As Integer = -1
         Dim i2 As Integer = s2.Length - 1
 
@@ -276,7 +276,7 @@ Module EBNFGen
 
         Dim s2() As String = code2.Split(" ".ToCharArray())
         Dim idx As String 'currect index
-        Dim ident As String = "" 'identifiers, previously lvl
+        Dim ident As String = "" 'identifiers
         Dim j2 As Integer = -1
         Dim i2 As Integer = s2.Length - 1
 
