@@ -367,17 +367,10 @@ Module Basic
             End If
             If c = "+" And SQ = False Then
                 str = str.Trim
-                ' A piece that looks like a call is run through Relations.Input with MakeVar set.
-                ' Its result is then read as the value of the variable named by
-                ' Relations.CurrentMethod, which then gets back the running method's name.
+                ' A piece that looks like a call is replaced by the value it returns.
                 If str Like "*.*(*)" Or str Like "*(*)" Then
                     str = str.Trim
-                    Dim Running As String = Relations.CurrentMethod
-                    Relations.MakeVar = True
-                    Relations.Input(str)
-                    Relations.MakeVar = False
-                    str = GetVal(Relations.CurrentMethod)
-                    Relations.CurrentMethod = Running
+                    str = Relations.CallValue(str)
                     Ans &= str
                 ElseIf str Like "'*'" Then
                     str = str.Trim
@@ -400,12 +393,7 @@ Module Basic
                 str = str.Trim
                 If str Like "*.*(*)" Or str Like "*(*)" Then
                     str = str.Trim
-                    Dim Running As String = Relations.CurrentMethod
-                    Relations.MakeVar = True
-                    Relations.Input(str)
-                    Relations.MakeVar = False
-                    str = GetVal(Relations.CurrentMethod)
-                    Relations.CurrentMethod = Running
+                    str = Relations.CallValue(str)
                     Ans &= str
                 ElseIf str Like "'*'" Then
                     str = str.Trim

@@ -11,9 +11,8 @@ Module Math
     Public DoEval As Boolean = True
 
     ''' <summary>
-    ''' Replaces each space-separated token by a value, then evaluates the result. Calls run through
-    ''' Input with MakeVar set, and their result is read from the variable named by CurrentMethod
-    ''' before the running method's name is put back.
+    ''' Replaces each space-separated token by a value, then evaluates the result. A call gives the
+    ''' value it returns, through CallValue.
     ''' "Sqrt|x" takes the root of a literal or variable and "Pi|" gives pi. Names starting with a
     ''' letter are looked up, and anything else is copied. Operators need spaces round them, so
     ''' "2*3" stays one token.
@@ -43,12 +42,7 @@ Module Math
                     Loop
                 End If
                 expr0 = expr0.Trim
-                Dim Running As String = CurrentMethod
-                MakeVar = True
-                Input(expr0)
-                MakeVar = False
-                expr0 = CStr(GetVal(CurrentMethod))
-                CurrentMethod = Running
+                expr0 = CallValue(expr0)
                 expr1 &= expr0 & " "
                 Continue Do
             End If

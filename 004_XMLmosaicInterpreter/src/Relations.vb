@@ -16,6 +16,20 @@ Module Relations
     End Sub
 
     ''' <summary>
+    ''' Runs a call with MakeVar set, so its return value lands in the variable named after the
+    ''' method, which Input leaves in CurrentMethod. That value is returned, and CurrentMethod gets
+    ''' back the running method's name.
+    ''' </summary>
+    Public Function CallValue(Request As String) As String
+        Dim Running As String = CurrentMethod
+        MakeVar = True
+        Input(Request)
+        MakeVar = False
+        CallValue = GetVal(CurrentMethod)
+        CurrentMethod = Running
+    End Function
+
+    ''' <summary>
     ''' Only a two-part "Class.Method" name is looked up; a three-part name does nothing.
     ''' </summary>
     Public Sub FindMethod(FullName As String, params As String)
