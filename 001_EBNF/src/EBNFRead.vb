@@ -17,9 +17,7 @@ Module EBNFRead
                    Select el %>
            </root>
 
-        Dim s As String
-        s = root
-        Return s
+        Return CStr(root)
 
     End Function
 
@@ -33,9 +31,7 @@ Module EBNFRead
                    Select el %>
            </root>
 
-        Dim s As String
-        s = root
-        Return s
+        Return CStr(root)
 
     End Function
 
@@ -48,9 +44,7 @@ Module EBNFRead
                    Select el %>
            </root>
 
-        Dim s As String
-        s = root
-        Return s
+        Return CStr(root)
 
     End Function
 
