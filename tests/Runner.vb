@@ -23,7 +23,7 @@ Module Runner
     ''' display, so a message box throws at once instead of waiting for a click. With PressEnter,
     ''' xdotool presses Enter on every window every 3 seconds, which closes a message box.
     ''' </summary>
-    Function Run(Exe As String, Input As String, Folder As String, Optional IOMap As Boolean = False, Optional Display As Boolean = False, Optional PressEnter As Boolean = False) As String
+    Function Run(Exe As String, Input As String, Folder As String, Optional IOMap As Boolean = False, Optional Display As Boolean = False, Optional PressEnter As Boolean = False, Optional Tries As Integer = 3) As String
         Dim Info As New ProcessStartInfo("mono", """" & Exe & """") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
             .RedirectStandardError = True, .WorkingDirectory = Folder}
@@ -41,7 +41,13 @@ Module Runner
                 Process.Start("xdotool", "search --name . key --window %@ Return").WaitForExit()
             Next
             If Not P.WaitForExit(180000) Then P.Kill()
-            Return Out.Result & Err.Result
+            Dim Output = Out.Result & Err.Result
+            ' Under Xvfb, Mono now and then fails to open the display before Main runs, so such a
+            ' run is started again.
+            If Display AndAlso Tries > 1 AndAlso Output.Contains("Could not open display") Then
+                Return Run(Exe, Input, Folder, IOMap, Display, PressEnter, Tries - 1)
+            End If
+            Return Output
         End Using
     End Function
 
