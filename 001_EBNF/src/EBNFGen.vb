@@ -131,13 +131,7 @@ Module EBNFGen
                 If sub_ Like "*(*)" Or sub_ Like "*(*)*" Then
                     index = j
                 Else
-                    ' The span ends where every '(' opened from sub_ on is closed, so a nested
-                    ' call's ')' does not end it.
-                    Dim open As Integer = sub_.Split("(").Length - sub_.Split(")").Length
-                    Do
-                        j = j + 1
-                        open = open + s(j).Split("(").Length - s(j).Split(")").Length
-                    Loop While open > 0
+                    j = CallSpanEnd(s, j)
                     index = index & "|" & j.ToString
                 End If
             ElseIf sub_.Contains("[") Then
@@ -253,13 +247,7 @@ Module EBNFGen
                 If sub_ Like "*(*)" Or sub_ Like "*(*)*" Then
                     index2 = j
                 Else
-                    ' The span ends where every '(' opened from sub_ on is closed, so a nested
-                    ' call's ')' does not end it.
-                    Dim open As Integer = sub_.Split("(").Length - sub_.Split(")").Length
-                    Do
-                        j = j + 1
-                        open = open + s(j).Split("(").Length - s(j).Split(")").Length
-                    Loop While open > 0
+                    j = CallSpanEnd(s, j)
                     index2 = index2 & "|" & j.ToString
                 End If
             Else
@@ -307,6 +295,19 @@ Module EBNFGen
         xml_ = <rep sid="3"><%= ident %></rep>
         xml2.Add(xml_)
     End Sub
+
+    ''' <summary>
+    ''' Returns the index of the word where every '(' opened from word j on is closed, so a
+    ''' nested call's ')' does not end the span.
+    ''' </summary>
+    Function CallSpanEnd(ByVal s() As String, ByVal j As Integer) As Integer
+        Dim open As Integer = s(j).Split("(").Length - s(j).Split(")").Length
+        Do
+            j = j + 1
+            open = open + s(j).Split("(").Length - s(j).Split(")").Length
+        Loop While open > 0
+        Return j
+    End Function
 
     ''' <summary>
     ''' Order matters: type names and if/elseif/else must be tested before the letter pattern,
